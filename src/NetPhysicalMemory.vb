@@ -1,0 +1,5 @@
+''' <summary>
+''' Empty module that declares no members.
+''' </summary>
+Module NetPhysicalMemory
+End Module
