@@ -42,7 +42,7 @@ Namespace InstallationCAB
       '===================================================================================================
 
       Dim linkfolderss As String = Environment.GetFolderPath(Environment.SpecialFolder.StartMenu) & "\" & AppSuggestedLocation
-      EPRO.Library.v3._5.EIO.DeleteAndRecreateDirectory(linkfolderss)
+      EIO.DeleteAndRecreateDirectory(linkfolderss)
 
       ' The first failing shortcut step skips all later shortcuts, and nothing is reported.
       Try
