@@ -284,6 +284,7 @@ Public Class FrmMain
             setCaptionDetails(sCaptionDetails)
         End If
 
+        MyLogFile.Log(String.Format("Installation Failed: {0} {1}", sCaption, sCaptionDetails))
         Me.isInstallationSuccessful = False
         cmdFinish.Enabled = True
 
