@@ -19,14 +19,11 @@ Module basUsingINIFiles
                                      ByVal defaultValue As String,
                                      ByVal valueSize As Integer) As String
         Dim KeyValue As String = If(defaultValue, String.Empty)
+        Dim lines As List(Of String) = readLines(iniFileName)
+        Dim keyLine As Integer = findKeyLine(lines, sectionName, KeyName)
 
-        If File.Exists(iniFileName) Then
-            Dim lines As New List(Of String)(File.ReadAllLines(iniFileName))
-            Dim keyLine As Integer = findKeyLine(lines, sectionName, KeyName)
-
-            If keyLine >= 0 Then
-                KeyValue = lines(keyLine).Substring(lines(keyLine).IndexOf("="c) + 1).Trim
-            End If
+        If keyLine >= 0 Then
+            KeyValue = lines(keyLine).Substring(lines(keyLine).IndexOf("="c) + 1).Trim
         End If
 
         If KeyValue.Length >= valueSize Then
@@ -45,12 +42,7 @@ Module basUsingINIFiles
                                       ByVal keyValue As String,
                                       ByVal iniFileName As String) As Boolean
         Try
-            Dim lines As New List(Of String)
-
-            If File.Exists(iniFileName) Then
-                lines.AddRange(File.ReadAllLines(iniFileName))
-            End If
-
+            Dim lines As List(Of String) = readLines(iniFileName)
             Dim keyLine As Integer = findKeyLine(lines, sectionName, KeyName)
 
             If keyLine >= 0 Then
@@ -79,6 +71,16 @@ Module basUsingINIFiles
         Catch ex As Exception
             Return False
         End Try
+    End Function
+
+    ''' <summary>
+    ''' The file's lines, none where there is no file.
+    ''' </summary>
+    Private Function readLines(ByVal iniFileName As String) As List(Of String)
+        If File.Exists(iniFileName) Then
+            Return New List(Of String)(File.ReadAllLines(iniFileName))
+        End If
+        Return New List(Of String)
     End Function
 
     Private Function isSection(ByVal line As String, ByVal sectionName As String) As Boolean
