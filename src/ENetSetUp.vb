@@ -27,13 +27,14 @@ Public Class Installer
         Try
             SubKey = UninstallFolderKey.OpenSubKey("Uninstall", True)
             If IsNothing(SubKey) Then
-                SubKey = UninstallFolderKey.CreateSubKey("Uninstall")
+                UninstallFolderKey.CreateSubKey("Uninstall").Close()
                 ' Reopened with write access, so SubKey can take values in the same way as
                 ' when the key already existed.
                 SubKey = UninstallFolderKey.OpenSubKey("Uninstall", True)
             End If
             ' From here on UninstallFolderKey refers to the Uninstall key, not to
             ' CurrentVersion.
+            UninstallFolderKey.Close()
             UninstallFolderKey = SubKey
 
         Catch ex As Exception
@@ -46,7 +47,7 @@ Public Class Installer
             ' "Setup.exe" gives "Setup".
             SubKey = UninstallFolderKey.OpenSubKey(AppName(False), True)
             If IsNothing(SubKey) Then
-                UninstallFolderKey.CreateSubKey(AppName(False))
+                UninstallFolderKey.CreateSubKey(AppName(False)).Close()
                 SubKey = UninstallFolderKey.OpenSubKey(AppName(False), True)
             End If
         Catch ex As Exception   'Sometimes a brand new one to be created eventually since it is new
@@ -175,8 +176,8 @@ Public Class Installer
                 ' Only created when _UninstallString is not empty; a Nothing value counts as
                 ' empty in this comparison.
                 StartMenuShortCut = CType(WshShell.CreateShortcut(String.Format("{0}\{1}.lnk", suggestedLocation, "Uninstall " & ShortCutName)), IWshRuntimeLibrary.WshShortcut)
-                ' Shortcuts join the folder and the relative path with a backslash.
-                ' AppUninstallString and AppModifyPath join them with no separator.
+                ' Shortcuts, AppUninstallString and AppModifyPath join the folder and the
+                ' relative path with a backslash.
                 StartMenuShortCut.TargetPath = String.Format("{0}\{1}", ApplicationFolderLocationOnHardDisk, _UninstallString)
                 StartMenuShortCut.Save()
             End If
@@ -255,12 +256,12 @@ Public Class Installer
     End Property
     Public ReadOnly Property AppUninstallString() As String
         Get
-            Return String.Format("{0}{1}", ApplicationFolderLocationOnHardDisk, _UninstallString)
+            Return String.Format("{0}\{1}", ApplicationFolderLocationOnHardDisk, _UninstallString)
         End Get
     End Property
     Public ReadOnly Property AppModifyPath() As String
         Get
-            Return String.Format("{0}{1}", ApplicationFolderLocationOnHardDisk, _ModifyPath)
+            Return String.Format("{0}\{1}", ApplicationFolderLocationOnHardDisk, _ModifyPath)
         End Get
     End Property
     Public ReadOnly Property AppReadme() As String

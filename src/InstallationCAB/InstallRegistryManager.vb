@@ -33,7 +33,7 @@ Namespace InstallationCAB
       ' VB compares a Nothing string as empty, so this test and the ones below treat Nothing and
       ' "" alike.
       If _IconRelativePath <> Nothing AndAlso Not IO.File.Exists(String.Format("{0}{1}", ApplicationFolderLocationOnHardDisk, _IconRelativePath)) Then
-        _ApplicationLocation = Nothing
+        _IconRelativePath = Nothing
       End If
 
       ' Registry values are written first, so a shortcut failure below cannot undo them.
@@ -148,15 +148,14 @@ Namespace InstallationCAB
 
     Public ReadOnly Property AppUninstallString As String
       Get
-        ' No separator is inserted, so _UninstallString and _ModifyPath need a leading one for
-        ' these registry paths.
-        Return String.Format("{0}{1}", ApplicationFolderLocationOnHardDisk, _UninstallString)
+        ' Joined with a backslash, as the shortcuts join _UninstallString and _ModifyPath.
+        Return String.Format("{0}\{1}", ApplicationFolderLocationOnHardDisk, _UninstallString)
       End Get
     End Property
 
     Public ReadOnly Property AppModifyPath As String
       Get
-        Return String.Format("{0}{1}", ApplicationFolderLocationOnHardDisk, _ModifyPath)
+        Return String.Format("{0}\{1}", ApplicationFolderLocationOnHardDisk, _ModifyPath)
       End Get
     End Property
 
@@ -205,10 +204,11 @@ Namespace InstallationCAB
       Try
         Dim oRegUninst As RegistryKey = oReg.OpenSubKey("Uninstall", True)
         If IsNothing(oRegUninst) Then
-          oRegUninst = oReg.CreateSubKey("Uninstall")
+          oReg.CreateSubKey("Uninstall").Close()
           ' Reopened with write access so the values below can be set.
           oRegUninst = oReg.OpenSubKey("Uninstall", True)
         End If
+        oReg.Close()
         oReg = oRegUninst
       Catch ex As Exception
         System.Diagnostics.Debug.Print(ex.Message)
@@ -221,7 +221,7 @@ Namespace InstallationCAB
         ' reuses this key and overwrites its values.
         oRegAppNamePath = oReg.OpenSubKey(AppName(), True)
         If IsNothing(oRegAppNamePath) Then
-          oReg.CreateSubKey(AppName())
+          oReg.CreateSubKey(AppName()).Close()
           oRegAppNamePath = oReg.OpenSubKey(AppName(), True)
         End If
 

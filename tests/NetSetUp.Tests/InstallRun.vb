@@ -27,7 +27,8 @@ Public Class InstallRun
         SetSetting("SetUpPacKageRelative", "\" & PACKAGE)
         SetSetting("ApplicationExecutorName", PACKAGE & ".exe")
         SetSetting("CompanyContact", "support@example.com")
-        SetSetting("UninstallerRelativeFolder", "\Uninstaller\Uninstall.exe")
+        SetSetting("UninstallerRelativeFolder", "Uninstaller\Uninstall.exe")
+        SetSetting("UpdaterRelativeFolder", "Updater\Updater.exe")
         SetSetting("isSilentMode", "1")
         SetSetting("ForceCertificatesInstallation", "0")
     End Sub

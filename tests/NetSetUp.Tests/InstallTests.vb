@@ -19,6 +19,7 @@ Public Class InstallTests
             Assert.Equal(location, install.UninstallValue("InstallLocation"))
             Assert.Equal("support@example.com", install.UninstallValue("Contact"))
             Assert.Equal(location & "\Uninstaller\Uninstall.exe", install.UninstallValue("UninstallString"))
+            Assert.Equal(location & "\Updater\Updater.exe", install.UninstallValue("ModifyPath"))
             Assert.Equal(Now.ToString("yyyyMMdd"), install.UninstallValue("InstallDate"))
 
             For Each shortcut As String In {Path.Combine("/" & install.Company, "TestApp", "TestApp.lnk"), Path.Combine(install.Home, "Desktop", "TestApp.lnk")}

@@ -18,14 +18,14 @@ Public Class InstallationCABTests
         ' Windows always has this key; a new Mono registry has not.
         Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion").Close()
         Try
-            Dim manager As New InstallRegistryManager(folder, name & ".exe", name, "support@example.com", "", "", "", "\Uninstall.exe", "", "Tool Title")
+            Dim manager As New InstallRegistryManager(folder, name & ".exe", name, "support@example.com", "", "", "", "Uninstall.exe", "", "Tool Title")
 
             Using entry As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & name)
                 Assert.Equal("Tool Title", entry.GetValue("DisplayName"))
                 Assert.Equal(folder & "\Uninstall.exe", entry.GetValue("UninstallString"))
             End Using
             Assert.Contains("TargetPath=" & folder & "\" & name & ".exe", File.ReadAllText(startMenu & "\Tool Title.lnk"))
-            Assert.Contains("TargetPath=" & folder & "\\Uninstall.exe", File.ReadAllText(startMenu & "\Uninstall Tool Title.lnk"))
+            Assert.Contains("TargetPath=" & folder & "\Uninstall.exe", File.ReadAllText(startMenu & "\Uninstall Tool Title.lnk"))
             Assert.Contains("TargetPath=" & folder & "\" & name & ".exe", File.ReadAllText(Path.Combine(desktop, "Tool Title.lnk")))
         Finally
             Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\" & name, False)
