@@ -35,6 +35,8 @@ Class OperatingSystem
             Return aService.Status
         Catch ex As Exception
             Return ServiceProcess.ServiceControllerStatus.Stopped
+        Finally
+            aService.Dispose()
         End Try
     End Function
 
@@ -133,8 +135,8 @@ Class OperatingSystem
     End Function
 
     ''' <summary>
-    ''' There is no timeout: this polls once a second until the status reads Running. A status read
-    ''' that fails reads as Stopped, so waiting continues.
+    ''' There is no timeout: this polls once a second until the status reads Running. A service that
+    ''' stops again, or a status read that fails, reads as Stopped and gives False.
     ''' </summary>
     Public Shared Function startService(ByVal serviceName As String) As Boolean
         If Not isServiceAvailable(serviceName) Then
@@ -152,6 +154,7 @@ Class OperatingSystem
 
         While Not getServiceStatus(serviceName) = ServiceProcess.ServiceControllerStatus.Running
             Threading.Thread.Sleep(1000)
+            If getServiceStatus(serviceName) = ServiceProcess.ServiceControllerStatus.Stopped Then Return False
         End While
 
         Return True

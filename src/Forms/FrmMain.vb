@@ -275,6 +275,7 @@ Public Class FrmMain
         lblCurrentActionDetail.Text = sCaption
     End Sub
     Private isInstallationSuccessful As Boolean
+    Private isSQLServerSetupRun As Boolean
     Private Sub InstallationFailed(Optional ByVal sCaption As String = Nothing, Optional ByVal sCaptionDetails As String = Nothing)
         If Not sCaption = Nothing Then
             setCaption(sCaption)
@@ -318,7 +319,9 @@ Public Class FrmMain
                 Dim SQLServer As New Server
                 If Not SQLServer.CanConnect Then
 
-                    If Me.isSilentMode Then
+                    If Me.isSilentMode AndAlso isSQLServerSetupRun Then
+                        InstallationFailed(Nothing, "Could not connect to " & CurrentComponent & " after its setup")
+                    ElseIf Me.isSilentMode Then
                         StartDownloadingSQLServer()
 
                     Else
@@ -357,6 +360,7 @@ Public Class FrmMain
                 setCaptionDetails("Waiting for " & getSQLServerName)
                 Application.DoEvents()
                 ShellWait.WaitProcessToExit(tmpBatFile, AppWinStyle.NormalFocus)
+                isSQLServerSetupRun = True
                 Application.DoEvents()
 
                 BeginComponentsChecking()
@@ -448,6 +452,7 @@ Public Class FrmMain
                             MyLogFile.Log("FileorFolderEntry: " & fileorFolderEntry)
                             If EIO.isThis_a_file(fileorFolderEntry) Then
                                 If File.Exists(fileorFolderEntry) Then
+                                    Directory.CreateDirectory(Path.GetDirectoryName(fileorFolderEntryDestination))
                                     File.Copy(fileorFolderEntry, fileorFolderEntryDestination, True)
                                     MyLogFile.Log("File Copied!!!")
                                 End If
@@ -462,6 +467,8 @@ Public Class FrmMain
                 End If
             Catch ex As Exception
                 MyLogFile.Log(New EException("Error Occurred During Backup", ex))
+                InstallationFailed("Installation Failed", "Backing Up Config Files Failed!")
+                Exit Sub
             End Try
 
             EIO.DeleteAndRecreateDirectory(ApplicationFolderLocationOnHardDisk)
@@ -517,6 +524,7 @@ Public Class FrmMain
                         MyLogFile.Log("FileorFolderEntry: " & fileorFolderEntry)
                         If EIO.isThis_a_file(fileorFolderEntry) Then
                             If File.Exists(fileorFolderEntry) Then
+                                Directory.CreateDirectory(Path.GetDirectoryName(fileorFolderEntryDestination))
                                 File.Copy(fileorFolderEntry, fileorFolderEntryDestination, True)
                                 MyLogFile.Log("File Copied!!!")
                             End If
@@ -706,7 +714,10 @@ Public Class FrmMain
                     .Close()
                 End With
             Catch ex As Exception
-
+                _FileStream.Close()
+                File.Delete(_FileStream.Name)
+                InstallationFailed("Download Failed!!!", "Details: " & ex.Message)
+                Exit Sub
             End Try
 
             If CurrentInstallingComponent = WaitingInstallationComponents.SQLServer Then

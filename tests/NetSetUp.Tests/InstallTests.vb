@@ -40,25 +40,32 @@ Public Class InstallTests
             File.WriteAllText(Path.Combine(installed, "app.config"), "user settings")
             Directory.CreateDirectory(Path.Combine(installed, "Data"))
             File.WriteAllText(Path.Combine(installed, "Data", "db.txt"), "user data")
+            Directory.CreateDirectory(Path.Combine(installed, "conf"))
+            File.WriteAllText(Path.Combine(installed, "conf", "user.config"), "user conf")
             File.WriteAllText(Path.Combine(installed, "old.txt"), "old")
 
             Using second As New InstallRun(first.Company)
                 File.WriteAllText(Path.Combine(second.PackageFolder, "app.config"), "package settings")
                 Directory.CreateDirectory(Path.Combine(second.PackageFolder, "Data"))
                 File.WriteAllText(Path.Combine(second.PackageFolder, "Data", "db.txt"), "package data")
+                Directory.CreateDirectory(Path.Combine(second.PackageFolder, "conf"))
+                File.WriteAllText(Path.Combine(second.PackageFolder, "conf", "user.config"), "package conf")
                 File.WriteAllText(Path.Combine(second.PackageFolder, "new.txt"), "new")
                 second.SetSetting("BackUpAppConfigFile", "1")
-                second.SetSetting("AppConfigFileRelativePath", "app.config,\Data")
+                second.SetSetting("AppConfigFileRelativePath", "app.config,\Data,\conf\user.config")
                 Try
                     second.Run()
 
                     Assert.Equal("user settings", File.ReadAllText(Path.Combine(installed, "app.config")))
                     Assert.Equal("user data", File.ReadAllText(Path.Combine(installed, "Data", "db.txt")))
+                    Assert.Equal("user conf", File.ReadAllText(Path.Combine(installed, "conf", "user.config")))
                     Assert.False(File.Exists(Path.Combine(installed, "old.txt")))
                     Assert.True(File.Exists(Path.Combine(installed, "new.txt")))
                 Finally
                     File.Delete("/Windows/Temp/app.config")
-                    If Directory.Exists("/Windows/Temp/Data") Then Directory.Delete("/Windows/Temp/Data", True)
+                    For Each folder As String In {"/Windows/Temp/Data", "/Windows/Temp/conf"}
+                        If Directory.Exists(folder) Then Directory.Delete(folder, True)
+                    Next
                 End Try
             End Using
         End Using
