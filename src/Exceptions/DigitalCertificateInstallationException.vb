@@ -1,7 +1,3 @@
-Imports EPRO.Library.Extensions
-Imports CODERiT.Logger.v._3._5.Exceptions
-
-
 Namespace Exceptions
 Public Class DigitalCertificateInstallationException
     Inherits EException

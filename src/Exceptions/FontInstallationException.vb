@@ -1,5 +1,3 @@
-Imports CODERiT.Logger.v._3._5.Exceptions
-
 Namespace Exceptions
 Public Class FontInstallationException
     Inherits EException
