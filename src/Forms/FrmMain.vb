@@ -8,12 +8,12 @@ Public Class FrmMain
 
 #Region "REGISTRY"
     Private Const COMM_KEY As String = "75771f5f7463481597c6e667dedb787766c04f8daee745f49a017d3678a9d70d"
-    Private Property CROSS___RunningUpdate() As Boolean
+    Private Property CROSS_RunningUpdate() As Boolean
         Get
             Return GetSetting(COMM_KEY, COMM_KEY, "RunningUpdate", "0")
         End Get
         Set(ByVal value As Boolean)
-            SaveSetting(COMM_KEY, COMM_KEY, "RunningUpdate", (Math.Abs(CType(-value, Long))).ToString)
+            SaveSetting(COMM_KEY, COMM_KEY, "RunningUpdate", Math.Abs(-value).ToString)
         End Set
     End Property
     Private Property CROSS_ApplicationName() As String
@@ -154,7 +154,7 @@ Public Class FrmMain
         End Get
     End Property
 
-    Private ReadOnly Property getBackUpAPPLICATION_CONFIG_FILE_PATHFile As Boolean
+    Private ReadOnly Property getBackUpAppConfigFile As Boolean
         Get
             Return EBoolean.valueOf(Registry.READ_APP_CONFIG("Installer", "BackUpAppConfigFile", APPLICATION_CONFIG_FILE_PATH, 0, 0, False))
         End Get
@@ -165,7 +165,7 @@ Public Class FrmMain
             Return Registry.READ_APP_CONFIG("Installer", "SilentInstallIndicatorRelativePath", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
-    Private ReadOnly Property getAPPLICATION_CONFIG_FILE_PATHFileRelativePath() As String
+    Private ReadOnly Property getAppConfigFileRelativePath() As String
         Get
             Return Registry.READ_APP_CONFIG("Installer", "AppConfigFileRelativePath", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
@@ -385,7 +385,7 @@ Public Class FrmMain
                 UninstallService()
             End If
         End If
-        If Me.CROSS___RunningUpdate AndAlso EIO.get_GUID_From_File(String.Format("{0}{1}\{2}", ApplicationPath, SetUpFolderInInstaller, ApplicationExecutorName)) = CROSS_GUID Then
+        If Me.CROSS_RunningUpdate AndAlso EIO.get_GUID_From_File(String.Format("{0}{1}\{2}", ApplicationPath, SetUpFolderInInstaller, ApplicationExecutorName)) = CROSS_GUID Then
             MyLogFile.Log(String.Format("Tring to Move {0} to {1}", String.Format("{0}{1}", ApplicationPath, SetUpFolderInInstaller), String.Format("{0}{1}", ApplicationPath, CROSS_SetUpPackageRelative)))
             Try
                 FileIO.FileSystem.MoveDirectory(String.Format("{0}{1}", ApplicationPath, SetUpFolderInInstaller), String.Format("{0}{1}", ApplicationPath, CROSS_SetUpPackageRelative))
@@ -404,19 +404,19 @@ Public Class FrmMain
             End If
             MyLogFile.Log("Configuring Ini Files")
 
-            Dim NetSetupIni As String = String.Format("{0}\netsetup.ini", ApplicationPath)
-            Registry.WRITE_APP_CONFIG("Installer", "SetUpPacKageRelative", "\..\" & CROSS_ApplicationName, NetSetupIni)
-            Registry.WRITE_APP_CONFIG("Installer", "ApplicationName", CROSS_ApplicationName, NetSetupIni)
-            Registry.WRITE_APP_CONFIG("Installer", "IconRelativeFilePath", IconPath, NetSetupIni)
+            Dim IniFilePath As String = String.Format("{0}\netsetup.ini", ApplicationPath)
+            Registry.WRITE_APP_CONFIG("Installer", "SetUpPacKageRelative", "\..\" & CROSS_ApplicationName, IniFilePath)
+            Registry.WRITE_APP_CONFIG("Installer", "ApplicationName", CROSS_ApplicationName, IniFilePath)
+            Registry.WRITE_APP_CONFIG("Installer", "IconRelativeFilePath", IconPath, IniFilePath)
 
-            Dim UpdaterPath As String = String.Format("{0}\..\{1}", ApplicationPath, getApplicationName)
-            NetSetupIni = String.Format("{0}\Updater\updater.ini", UpdaterPath)
-            Registry.WRITE_APP_CONFIG("Updater", "ApplicationName", getApplicationName, NetSetupIni)
-            If IconPath <> String.Empty Then Registry.WRITE_APP_CONFIG("Updater", "IconRelativeFilePath", "\.." & IconPath, NetSetupIni)
+            Dim ApplicationPackagePath As String = String.Format("{0}\..\{1}", ApplicationPath, getApplicationName)
+            IniFilePath = String.Format("{0}\Updater\updater.ini", ApplicationPackagePath)
+            Registry.WRITE_APP_CONFIG("Updater", "ApplicationName", getApplicationName, IniFilePath)
+            If IconPath <> String.Empty Then Registry.WRITE_APP_CONFIG("Updater", "IconRelativeFilePath", "\.." & IconPath, IniFilePath)
 
-            NetSetupIni = String.Format("{0}\Uninstaller\uninstaller.ini", UpdaterPath)
-            Registry.WRITE_APP_CONFIG("UnInstaller", "SetUpPacKageRelative", "\..\" & getApplicationName, NetSetupIni)
-            Registry.WRITE_APP_CONFIG("UnInstaller", "ApplicationName", getApplicationName, NetSetupIni)
+            IniFilePath = String.Format("{0}\Uninstaller\uninstaller.ini", ApplicationPackagePath)
+            Registry.WRITE_APP_CONFIG("UnInstaller", "SetUpPacKageRelative", "\..\" & getApplicationName, IniFilePath)
+            Registry.WRITE_APP_CONFIG("UnInstaller", "ApplicationName", getApplicationName, IniFilePath)
         End If
         CurrentComponent = getApplicationName
         setCaption("Installing...")
@@ -430,11 +430,11 @@ Public Class FrmMain
         Else
             '---ALREADY EXIST----------------------
             Try
-                MyLogFile.Log("Me.getBackUpAPPLICATION_CONFIG_FILE_PATHFile: " & Me.getBackUpAPPLICATION_CONFIG_FILE_PATHFile)
-                If Me.getBackUpAPPLICATION_CONFIG_FILE_PATHFile Then
+                MyLogFile.Log("Me.getBackUpAppConfigFile: " & Me.getBackUpAppConfigFile)
+                If Me.getBackUpAppConfigFile Then
                     MyLogFile.Log("Doing BackUps")
                     '------CREATE BACK UP-------------------------
-                    Dim fileorFolderEntrys() As String = Split(getAPPLICATION_CONFIG_FILE_PATHFileRelativePath, ",")
+                    Dim fileorFolderEntrys() As String = Split(getAppConfigFileRelativePath, ",")
 
                     For Each fileorFolderEntry In fileorFolderEntrys
                         If fileorFolderEntry Is Nothing OrElse fileorFolderEntry = String.Empty OrElse fileorFolderEntry.Trim.Length = 0 Then
@@ -504,9 +504,9 @@ Public Class FrmMain
                                           UpdaterRelativeFolder, AppReadMeURL, CompanyPhoneNumber, True, False, True, 0, IconRelativeFilePath)
 
         Try
-            If Me.getBackUpAPPLICATION_CONFIG_FILE_PATHFile Then
+            If Me.getBackUpAppConfigFile Then
                 '------RESTORE BACK UPS-------------------------
-                Dim fileorFolderEntrys() As String = Split(getAPPLICATION_CONFIG_FILE_PATHFileRelativePath, ",")
+                Dim fileorFolderEntrys() As String = Split(getAppConfigFileRelativePath, ",")
                 MyLogFile.Log("Restoring Back Ups")
                 For Each fileorFolderEntry In fileorFolderEntrys
                     If fileorFolderEntry Is Nothing OrElse fileorFolderEntry = String.Empty OrElse fileorFolderEntry.Trim.Length = 0 Then
@@ -647,7 +647,7 @@ Public Class FrmMain
     Private Sub FrmMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FrmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             If File.Exists(String.Format("{0}{1}", ApplicationPath, getSilentInstallIndicatorRelativePath)) Then
                 isSilentMode = True
@@ -691,7 +691,7 @@ Public Class FrmMain
             End Try
         End If
 
-        CROSS___RunningUpdate = False
+        CROSS_RunningUpdate = False
         Close()
     End Sub
 
