@@ -68,42 +68,42 @@ Public Class FrmMain
     End Property
     Private ReadOnly Property CompanyWebsiteURL As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "CompanyWebsiteURL", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "CompanyWebsiteURL", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property CompanyContact As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "CompanyContact", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "CompanyContact", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property CompanyURLAboutUS As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "CompanyURLAboutUS", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "CompanyURLAboutUS", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property CompanyUpdateSoftwareURL As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "CompanyUpdateSoftwareURL", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "CompanyUpdateSoftwareURL", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property CompanyHelpURL As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "CompanyHelpURL", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "CompanyHelpURL", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property CompanyPhoneNumber As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "CompanyPhoneNumber", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "CompanyPhoneNumber", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property AppReadMeURL As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "AppReadMeURL", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "AppReadMeURL", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property SetUpFolderInInstaller() As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "SetUpPacKageRelative", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "SetUpPacKageRelative", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property ShortCutName() As String
@@ -118,89 +118,89 @@ Public Class FrmMain
     End Property
     Private ReadOnly Property CompanyFolderName() As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "CompanyName", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "CompanyName", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property UninstallerRelativeFolder() As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "UninstallerRelativeFolder", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "UninstallerRelativeFolder", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property IconRelativeFilePath() As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "IconRelativeFilePath", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "IconRelativeFilePath", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property UpdaterRelativeFolder() As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "UpdaterRelativeFolder", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "UpdaterRelativeFolder", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
 
     Private ReadOnly Property AppServiceExeName() As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "AppServiceExeName", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "AppServiceExeName", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
 
     Private ReadOnly Property AppServiceName() As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "AppServiceName", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "AppServiceName", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property ForceInstallService() As Boolean
         Get
-            Return EBoolean.valueOf(Registry.READ_APP_CONFIG("Installer", "ForceInstallService", APPLICATION_CONFIG_FILE_PATH, 0, 0, False))
+            Return EBoolean.valueOf(Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "ForceInstallService", APPLICATION_CONFIG_FILE_PATH, 0, 0, False))
         End Get
     End Property
 
     Private ReadOnly Property getBackUpAppConfigFile As Boolean
         Get
-            Return EBoolean.valueOf(Registry.READ_APP_CONFIG("Installer", "BackUpAppConfigFile", APPLICATION_CONFIG_FILE_PATH, 0, 0, False))
+            Return EBoolean.valueOf(Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "BackUpAppConfigFile", APPLICATION_CONFIG_FILE_PATH, 0, 0, False))
         End Get
     End Property
 
     Private ReadOnly Property getSilentInstallIndicatorRelativePath() As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "SilentInstallIndicatorRelativePath", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "SilentInstallIndicatorRelativePath", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property getAppConfigFileRelativePath() As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "AppConfigFileRelativePath", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "AppConfigFileRelativePath", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property ApplicationExecutorName() As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "ApplicationExecutorName", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "ApplicationExecutorName", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property getApplicationName() As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "ApplicationName", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "ApplicationName", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private Property isSilentMode() As Boolean
         Get
-            Return Not Val(Registry.READ_APP_CONFIG("Installer", "isSilentMode", APPLICATION_CONFIG_FILE_PATH, 0, 0, False)) = 0
+            Return Not Val(Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "isSilentMode", APPLICATION_CONFIG_FILE_PATH, 0, 0, False)) = 0
         End Get
         Set(ByVal value As Boolean)
-            Registry.WRITE_APP_CONFIG("Installer", "isSilentMode", EInt.valueOf(value), APPLICATION_CONFIG_FILE_PATH)
+            Registry.WRITE_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "isSilentMode", EInt.valueOf(value), APPLICATION_CONFIG_FILE_PATH)
         End Set
     End Property
     Private ReadOnly Property installSQLServer() As Boolean
         Get
-            Return Not Val(Registry.READ_APP_CONFIG("Installer", "installSQLServer", APPLICATION_CONFIG_FILE_PATH, 0, 0, False)) = 0
+            Return Not Val(Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "installSQLServer", APPLICATION_CONFIG_FILE_PATH, 0, 0, False)) = 0
         End Get
     End Property
     Private ReadOnly Property ForceCertificatesInstallation() As Boolean
         Get
-            Return Not Val(Registry.READ_APP_CONFIG("Installer", "ForceCertificatesInstallation", APPLICATION_CONFIG_FILE_PATH, 1, 0, False)) = 0
+            Return Not Val(Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "ForceCertificatesInstallation", APPLICATION_CONFIG_FILE_PATH, 1, 0, False)) = 0
         End Get
     End Property
     Private ReadOnly Property getCertificatesRelativePath() As String
         Get
-            Return Registry.READ_APP_CONFIG("Installer", "CertificatesRelativePath", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "CertificatesRelativePath", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Public Property ApplicationToRunAfterInstall() As String
@@ -216,17 +216,17 @@ Public Class FrmMain
 #Region "INSTALLERS JOBS AND SQLSERVER"
     Private ReadOnly Property getSQLServerName() As String
         Get
-            Return Registry.READ_APP_CONFIG("SQLServer", "SQLServerName", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_SQL_SERVER_SECTION, "SQLServerName", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property getSQLServer32bitURL() As String
         Get
-            Return Registry.READ_APP_CONFIG("SQLServer", "downloadURL32", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_SQL_SERVER_SECTION, "downloadURL32", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property getSQLServer64bitURL() As String
         Get
-            Return Registry.READ_APP_CONFIG("SQLServer", "downloadURL64", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
+            Return Registry.READ_APP_CONFIG(INI_FILE_SQL_SERVER_SECTION, "downloadURL64", APPLICATION_CONFIG_FILE_PATH, Nothing, 0, False)
         End Get
     End Property
     Private ReadOnly Property getSQLServerURi() As Uri
@@ -349,7 +349,7 @@ Public Class FrmMain
     End Sub
     Private Sub ContinueSQLServerInstallation()
 
-        Dim SQLServerExeFilePath As String = String.Format("{0}\{1}", "C:\Windows\Temp", EIO.getFileName(getSQLServerURi))
+        Dim SQLServerExeFilePath As String = String.Format("{0}\{1}", WINDOWS_TEMP_FOLDER, EIO.getFileName(getSQLServerURi))
 
         If File.Exists(SQLServerExeFilePath) Then
 
@@ -405,9 +405,9 @@ Public Class FrmMain
             MyLogFile.Log("Configuring Ini Files")
 
             Dim IniFilePath As String = String.Format("{0}\netsetup.ini", ApplicationPath)
-            Registry.WRITE_APP_CONFIG("Installer", "SetUpPacKageRelative", "\..\" & CROSS_ApplicationName, IniFilePath)
-            Registry.WRITE_APP_CONFIG("Installer", "ApplicationName", CROSS_ApplicationName, IniFilePath)
-            Registry.WRITE_APP_CONFIG("Installer", "IconRelativeFilePath", IconPath, IniFilePath)
+            Registry.WRITE_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "SetUpPacKageRelative", "\..\" & CROSS_ApplicationName, IniFilePath)
+            Registry.WRITE_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "ApplicationName", CROSS_ApplicationName, IniFilePath)
+            Registry.WRITE_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "IconRelativeFilePath", IconPath, IniFilePath)
 
             Dim ApplicationPackagePath As String = String.Format("{0}\..\{1}", ApplicationPath, getApplicationName)
             IniFilePath = String.Format("{0}\Updater\updater.ini", ApplicationPackagePath)
@@ -445,7 +445,7 @@ Public Class FrmMain
                             End If
 
                             MyLogFile.Log("FileorFolderEntry: " & fileorFolderEntry)
-                            Dim fileorFolderEntryDestination As String = String.Format("{0}{1}", "C:\Windows\Temp", fileorFolderEntry)
+                            Dim fileorFolderEntryDestination As String = String.Format("{0}{1}", WINDOWS_TEMP_FOLDER, fileorFolderEntry)
                             MyLogFile.Log("FileorFolderEntryDestination: " & fileorFolderEntryDestination)
 
                             fileorFolderEntry = String.Format("{0}{1}", ApplicationFolderLocationOnHardDisk, fileorFolderEntry)
@@ -520,7 +520,7 @@ Public Class FrmMain
                         Dim fileorFolderEntryDestination As String = String.Format("{0}{1}", ApplicationFolderLocationOnHardDisk, fileorFolderEntry)
                         MyLogFile.Log("FileorFolderEntryDestination: " & fileorFolderEntryDestination)
 
-                        fileorFolderEntry = String.Format("{0}{1}", "C:\Windows\Temp", fileorFolderEntry)
+                        fileorFolderEntry = String.Format("{0}{1}", WINDOWS_TEMP_FOLDER, fileorFolderEntry)
                         MyLogFile.Log("FileorFolderEntry: " & fileorFolderEntry)
                         If EIO.isThis_a_file(fileorFolderEntry) Then
                             If File.Exists(fileorFolderEntry) Then
@@ -567,7 +567,7 @@ Public Class FrmMain
         Dim sqlServerURL As String = getSQLServerURL()
         LastDownloadedURL = sqlServerURL
 
-        If File.Exists(String.Format("{0}\{1}", "C:\Windows\Temp", EIO.getFileName(New Uri(sqlServerURL)))) Then
+        If File.Exists(String.Format("{0}\{1}", WINDOWS_TEMP_FOLDER, EIO.getFileName(New Uri(sqlServerURL)))) Then
             ContinueSQLServerInstallation()
             Exit Sub
         End If
@@ -705,7 +705,7 @@ Public Class FrmMain
 
 
             'Save the downloaded installation file
-            Dim _FileStream As New FileStream("C:\Windows\Temp\" & EIO.getFileName(New Uri(LastDownloadedURL)), FileMode.Create, FileAccess.Write)
+            Dim _FileStream As New FileStream(WINDOWS_TEMP_FOLDER & "\" & EIO.getFileName(New Uri(LastDownloadedURL)), FileMode.Create, FileAccess.Write)
             Try
                 With _FileStream
                     _FileStream.Write(e.Result, 0, e.Result.Length)
