@@ -74,10 +74,10 @@ Friend Class EIO
 
     Public Shared Function get_GUID_From_File(ByVal FilePath As String) As String
         Try
-            Dim assembly As [System].Reflection.Assembly = [System].Reflection.Assembly.Load(IO.File.ReadAllBytes(FilePath))
+            Dim assembly As System.Reflection.Assembly = System.Reflection.Assembly.Load(IO.File.ReadAllBytes(FilePath))
             ' Index 0 throws when no GuidAttribute is present, and that is caught into
             ' String.Empty.
-            Dim guid As String = DirectCast(assembly.GetCustomAttributes(GetType([System].Runtime.InteropServices.GuidAttribute), True)(0), [System].Runtime.InteropServices.GuidAttribute).Value
+            Dim guid As String = DirectCast(assembly.GetCustomAttributes(GetType(System.Runtime.InteropServices.GuidAttribute), True)(0), System.Runtime.InteropServices.GuidAttribute).Value
             ' Loaded from its bytes, so the file itself is not kept open or locked.
             assembly = Nothing
             Return guid

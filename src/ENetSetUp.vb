@@ -410,9 +410,9 @@ Public Class Log1
     End Sub
 
     'File Operation
-    Public Shared Function isFolderWritable(folder__full__path As String) As Boolean
+    Public Shared Function isFolderWritable(folderFullPath As String) As Boolean
         Try
-            Dim FileToBeWritten As String = String.Format("{0}\{1}", folder__full__path, TEST_FILE)
+            Dim FileToBeWritten As String = String.Format("{0}\{1}", folderFullPath, TEST_FILE)
             IO.File.WriteAllText(FileToBeWritten, TEST_FILE)
             IO.File.Delete(FileToBeWritten)
             Return True

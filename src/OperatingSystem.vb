@@ -336,9 +336,7 @@ Class OperatingSystem
 
             store.Open(System.Security.Cryptography.X509Certificates.OpenFlags.ReadOnly)
 
-            Dim CERTIFICATES As System.Security.Cryptography.X509Certificates.X509Certificate2Collection = store.Certificates
-
-            For Each x509Certificate2 As System.Security.Cryptography.X509Certificates.X509Certificate2 In CERTIFICATES
+            For Each x509Certificate2 As System.Security.Cryptography.X509Certificates.X509Certificate2 In store.Certificates
                 ' Whole-subject comparison, case-insensitive, so "CN=Foo" does not match "CN=Foo,
                 ' O=Bar". The first match wins.
                 If x509Certificate2.Subject.ToLower = CertificateName.ToLower Then

@@ -41,14 +41,14 @@ Namespace InstallationCAB
 
       '===================================================================================================
 
-      Dim linkfolderss As String = Environment.GetFolderPath(Environment.SpecialFolder.StartMenu) & "\" & AppSuggestedLocation
-      EIO.DeleteAndRecreateDirectory(linkfolderss)
+      Dim linkFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.StartMenu) & "\" & AppSuggestedLocation
+      EIO.DeleteAndRecreateDirectory(linkFolder)
 
       ' The first failing shortcut step skips all later shortcuts, and nothing is reported.
       Try
         Dim IWshShell As IWshRuntimeLibrary.WshShell = New IWshRuntimeLibrary.WshShellClass 'iWshShell3 functions are only available in version 4.0 of the run-time library
         Dim SC As IWshRuntimeLibrary.WshShortcut
-        SC = IWshShell.CreateShortcut(String.Format("{0}\{1}.lnk", linkfolderss, AppTitle))
+        SC = IWshShell.CreateShortcut(String.Format("{0}\{1}.lnk", linkFolder, AppTitle))
         SC.TargetPath = String.Format("{0}\{1}", ApplicationFolderLocationOnHardDisk, _ExecutorName)
         If _IconRelativePath <> Nothing Then
           ' The icon path is appended with no separator, so _IconRelativePath must start with one.
@@ -58,14 +58,14 @@ Namespace InstallationCAB
         SC.Save()
         'UninstallString
         If _UninstallString <> "" Then
-          SC = IWshShell.CreateShortcut(String.Format("{0}\{1}.lnk", linkfolderss, "Uninstall " & AppTitle))
+          SC = IWshShell.CreateShortcut(String.Format("{0}\{1}.lnk", linkFolder, "Uninstall " & AppTitle))
           SC.TargetPath = String.Format("{0}\{1}", ApplicationFolderLocationOnHardDisk, _UninstallString)
           SC.Save()
         End If
 
         'ModifyPath
         If _ModifyPath <> "" OrElse Not _NoModify Then
-          SC = IWshShell.CreateShortcut(String.Format("{0}\{1}.lnk", linkfolderss, "Update " & AppTitle))
+          SC = IWshShell.CreateShortcut(String.Format("{0}\{1}.lnk", linkFolder, "Update " & AppTitle))
           SC.TargetPath = String.Format("{0}\{1}", ApplicationFolderLocationOnHardDisk, _ModifyPath)
           SC.Save()
         End If
@@ -241,7 +241,7 @@ Namespace InstallationCAB
         oRegAppNamePath.SetValue("InstallDate", AppInstallDate, RegistryValueKind.String)
         oRegAppNamePath.SetValue("InstallLocation", ApplicationFolderLocationOnHardDisk, RegistryValueKind.String)
         oRegAppNamePath.SetValue("InstallSource", System.Windows.Forms.Application.StartupPath, RegistryValueKind.String)
-        oRegAppNamePath.SetValue("Publisher", (FileVersionInfo.GetVersionInfo(AppNameFullPath)).CompanyName, RegistryValueKind.String)
+        oRegAppNamePath.SetValue("Publisher", FileVersionInfo.GetVersionInfo(AppNameFullPath).CompanyName, RegistryValueKind.String)
         ' Megabytes with two decimals in the current culture, e.g. 5,242,880 bytes gives "5.00 MB
         ' ".
         oRegAppNamePath.SetValue("Size", FormatNumber(My.Computer.FileSystem.GetFileInfo(AppNameFullPath).Length / (1024 * 1024), 2) & " MB ", RegistryValueKind.String)
@@ -259,11 +259,11 @@ Namespace InstallationCAB
         ' it.
         Try
           ' Kilobytes, rounded, e.g. 5,242,880 bytes gives 5120.
-          oRegAppNamePath.SetValue("EstimatedSize", Math.Round(FileIO.FileSystem.GetFileInfo(AppNameFullPath).Length / (1024 * 1), 0), RegistryValueKind.DWord)
+          oRegAppNamePath.SetValue("EstimatedSize", Math.Round(FileIO.FileSystem.GetFileInfo(AppNameFullPath).Length / 1024, 0), RegistryValueKind.DWord)
         Catch ex As Exception
         End Try
-        oRegAppNamePath.SetValue("VersionMajor", (FileVersionInfo.GetVersionInfo(AppNameFullPath)).FileMajorPart, RegistryValueKind.DWord)
-        oRegAppNamePath.SetValue("VersionMinor", (FileVersionInfo.GetVersionInfo(AppNameFullPath)).FileMinorPart, RegistryValueKind.DWord)
+        oRegAppNamePath.SetValue("VersionMajor", FileVersionInfo.GetVersionInfo(AppNameFullPath).FileMajorPart, RegistryValueKind.DWord)
+        oRegAppNamePath.SetValue("VersionMinor", FileVersionInfo.GetVersionInfo(AppNameFullPath).FileMinorPart, RegistryValueKind.DWord)
 
         oRegAppNamePath.SetValue("WindowsInstaller", AppWindowsInstaller, RegistryValueKind.DWord)
         oRegAppNamePath.SetValue("Language", AppLanguage, RegistryValueKind.DWord)
