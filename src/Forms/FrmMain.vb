@@ -404,7 +404,7 @@ Public Class FrmMain
             End If
             MyLogFile.Log("Configuring Ini Files")
 
-            Dim IniFilePath As String = String.Format("{0}\netsetup.ini", ApplicationPath)
+            Dim IniFilePath As String = APPLICATION_CONFIG_FILE_PATH
             Registry.WRITE_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "SetUpPacKageRelative", "\..\" & CROSS_ApplicationName, IniFilePath)
             Registry.WRITE_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "ApplicationName", CROSS_ApplicationName, IniFilePath)
             Registry.WRITE_APP_CONFIG(INI_FILE_INSTALLER_SECTION, "IconRelativeFilePath", IconPath, IniFilePath)
